@@ -27,7 +27,7 @@ Module AppPaths
     ''' </summary>
     Public Function GetWorkingDirectory() As String
         Dim workingDir As String = ConfigRootPath & Strings2.Decoder.Decode(1659252035 Xor 1659255015)
-        Dim iniValue As String = IniFile.IniNative.ReadValue(Strings2.Decoder.Decode(348065100 Xor 348062104), Strings2.Decoder.Decode(-2009734313 Xor -2009731385), "", Branding.Defaults.IniFilePath)
+        Dim iniValue As String = IniFile.IniNative.ReadIniValue(Strings2.Decoder.Decode(348065100 Xor 348062104), Strings2.Decoder.Decode(-2009734313 Xor -2009731385), "", Branding.Defaults.IniFilePath)
         Try
             ' Created even when the ini value overrides it.
             If Not System.IO.Directory.Exists(workingDir) Then System.IO.Directory.CreateDirectory(workingDir)

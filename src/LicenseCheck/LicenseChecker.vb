@@ -153,7 +153,7 @@ Module LicenseChecker
             Dim HWID As String = Mid(Obj.HWValue(), 11, 19)
 
             'Weitere Hardware / Software
-            validKeys = {HWID, Branding.Defaults.kAHIS6WXPR, Branding.Defaults.EmptyValue}
+            validKeys = {HWID, Branding.Defaults.TrueValue, Branding.Defaults.EmptyValue}
 
             For index As Integer = 0 To validKeys.Length - 1
                 If String.Compare(CipherHEX.ToUpper, validKeys(index).ToUpper) = 0 Then
@@ -291,7 +291,7 @@ Module LicenseChecker
 
                 'Weitere Hardware / Software
                 Dim validKeys As String() = _
-                    {HWID, Branding.Defaults.kAHIS6WXPR, Branding.Defaults.EmptyValue}
+                    {HWID, Branding.Defaults.TrueValue, Branding.Defaults.EmptyValue}
 
                 For n As Integer = 0 To validKeys.Length - 1
                     If String.Compare(CipherHEX.ToUpper, _

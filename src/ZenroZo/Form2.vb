@@ -11,7 +11,7 @@ Namespace ZenroZo
 ''' <summary>
 ''' Lists library folders in the combo box, the machining files of the chosen folder in the list
 ''' box, and the chosen file's groups and operations as a checkable tree. Checked leaf nodes are
-''' sent to OperationImporter as one comma-separated string.
+''' sent to OperationImporter as one "file|id-id" string.
 ''' </summary>
 Public Class Form2
     ''' <summary>
@@ -518,9 +518,9 @@ Public Class Form2
         End If
         Dim _sname = Me.TreeView1.Nodes(0).Name
         ' Example: a root Name of "C:\Lib\part" with checked leaves 5 and 9 gives
-        ' "C:\Lib\part,5,9".
-        Dim _sfullname = _sname & "," & _sid
-        Dim _importFlags As OperationImporter.ImportFlags = OperationImporter.GetImportFlags()
+        ' "C:\Lib\part|5-9", the form that OperationImporter.ImportOperations reads.
+        Dim _sfullname = _sname & "|" & Replace(_sid, ",", "-")
+        Dim _importFlags As OperationImporter.ImportFlags = OperationImporter.LoadImportFlags()
         If (OperationImporter.ImportOperations(_sfullname, _importFlags)) Then
             ' Keeps the three most recently imported file paths. A path already in any slot leaves
             ' the order unchanged. Otherwise it goes into slot 1 and the rest move down: with A,
