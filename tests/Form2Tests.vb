@@ -52,6 +52,7 @@ Public Class FolderTests
         Dim library As String = MakeLibrary()
         Using form As Form2 = OpenForm2()
             form.ComboBox1.SelectedIndex = 1
+            Assert.Equal(library, form.ComboBox1.Text)
             Assert.Equal({"blank.txt", "old.txt.bak", "part.txt"}, ListItems(form))
         End Using
     End Sub
