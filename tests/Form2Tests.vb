@@ -100,7 +100,9 @@ Public Class TreeTests
 
     <Fact>
     Public Sub Choosing_a_file_shows_its_groups_and_operations()
-        MakeLibrary()
+        ' Two groups of one name, an operation whose ID is also a group's, and one at the top level.
+        File.WriteAllText(Path.Combine(MakeLibrary(), "twins.txt"), "machine mill" & vbLf & "group 1 0 Machine Group-1" & vbLf & "group 2 1 Rough" & vbLf &
+            "group 3 1 Rough" & vbLf & "op 4 0 1 1 12 0 Face" & vbLf & "op 3 2 1 1 10 0 Outside" & vbLf & "op 8 3 3 3 6 0 Holes" & vbLf)
         Using form As Form2 = OpenForm2()
             form.ComboBox1.SelectedIndex = 1
             form.ListBox1.SelectedItem = "part.txt"
@@ -114,12 +116,18 @@ Public Class TreeTests
             form.ListBox1.SelectedItem = "blank.txt"
             Assert.Equal(1, form.TreeView1.Nodes.Count)
             Assert.Equal("No tools or operations found in this file.", form.TreeView1.Nodes(0).Text)
+            form.ListBox1.SelectedItem = "twins.txt"
+            root = form.TreeView1.Nodes(0)
+            Assert.Equal({"2", "3", "4"}, root.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Name))
+            Assert.Equal({"3"}, root.Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Name))
+            Assert.Equal({"8"}, root.Nodes(1).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Name))
         End Using
     End Sub
 
-    Private Sub MouseDown(ByVal form As Form2, ByVal node As TreeNode, ByVal button As MouseButtons)
+    Private Sub MouseDown(ByVal form As Form2, ByVal node As TreeNode, ByVal button As MouseButtons, Optional ByVal onCheckBox As Boolean = False)
         Dim bounds As Drawing.Rectangle = node.Bounds
-        GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form.TreeView1, {New MouseEventArgs(button, 1, bounds.X + bounds.Width \ 2, bounds.Y + bounds.Height \ 2, 0)})
+        ' The check box is drawn just left of the node's text.
+        GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form.TreeView1, {New MouseEventArgs(button, 1, If(onCheckBox, bounds.X - 9, bounds.X + bounds.Width \ 2), bounds.Y + bounds.Height \ 2, 0)})
     End Sub
 
     <Fact>
@@ -133,6 +141,9 @@ Public Class TreeTests
             Assert.Equal({False, True, False}, group.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Checked))
             MouseDown(form, group.Nodes(1), MouseButtons.Left)
             Assert.False(group.Nodes(1).Checked)
+            MouseDown(form, group.Nodes(1), MouseButtons.Left, onCheckBox:=True)
+            Assert.True(group.Nodes(1).Checked)
+            MouseDown(form, group.Nodes(1), MouseButtons.Left)
             MouseDown(form, group, MouseButtons.Right)
             Assert.True(group.Checked)
             Assert.Equal({True, True, True}, group.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Checked))
@@ -158,9 +169,9 @@ Public Class ImportTests
             group.Nodes(2).Checked = True
             form.Import.PerformClick()
             Assert.Equal({"machine mill", "group 2 1 Rough", "op 5 2 1 1 10 0.5 Outside",
-                          "options 5 CalcFeedsAndSpeed=False DisableDuplicateToolCheck=True ImportOperationGeometry=False ImportOperationGroups=True SetOpViewsToCurrentSystemViews=False",
+                          "options 5 CalcFeedsAndSpeed=False DisableDuplicateToolCheck=False ImportOperationGeometry=False ImportOperationGroups=True SetOpViewsToCurrentSystemViews=False",
                           "op 9 2 2 2 8 0 Pocket",
-                          "options 9 CalcFeedsAndSpeed=False DisableDuplicateToolCheck=True ImportOperationGeometry=False ImportOperationGroups=False SetOpViewsToCurrentSystemViews=False"}, CurrentPartLines())
+                          "options 9 CalcFeedsAndSpeed=False DisableDuplicateToolCheck=False ImportOperationGeometry=False ImportOperationGroups=False SetOpViewsToCurrentSystemViews=False"}, CurrentPartLines())
             Assert.Equal(library & "\part.txt", IniNative.ReadIniValue(Global.My.Resources.LibHisAlone, Global.My.Resources.LibHisItem1, "", Branding.Defaults.IniFilePath))
             Assert.True(form.history1ToolStripMenuItem.Available)
             Assert.Equal("part.txt", form.history1ToolStripMenuItem.Text)

@@ -14,7 +14,7 @@ Public Class ImporterTests
     Public Sub Bad_input_a_missing_file_and_an_unreadable_file_are_refused()
         Dim broken As String = Path.Combine(Folder, "broken.txt")
         File.WriteAllText(broken, "op x 2 1 1 10 0 Bad")
-        For Each request In {({"", "未輸入檔案名稱及ID編號"}), ({"a|1|2", "導入參數設置錯誤, 源數據應為如: C:\XXX\1.mcam|1"}),
+        For Each request In {({"", "未輸入檔案名稱及ID編號"}), ({"a|1|2", "導入參數設置錯誤, 源數據應為如: C:\XXX\1.mcam|1"}), ({"a", "導入參數設置錯誤, 源數據應為如: C:\XXX\1.mcam|1"}),
                              ({Path.Combine(Folder, "gone.txt") & "|1", "检测不到此NC文件-"}), ({broken & "|1", "NC打開失敗, 請修改NC文件"})}
             Dim result As Boolean = True
             Assert.Equal({request(1)}, BoxTexts(Sub() result = OperationImporter.ImportOperations(request(0), New OperationImporter.ImportFlags())))

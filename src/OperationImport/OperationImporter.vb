@@ -90,13 +90,15 @@ Module OperationImporter
                         Dim myGRPdat As Mastercam.Support.Types.ExternalGroupsFileData() = {}
                         Dim myOPSdat As Mastercam.Support.Types.ExternalOpsFileData() = {}
 
-                        ' Only a False result from this check stops the import. An exception
-                        ' thrown here is ignored and the import goes on.
+                        ' A False result from this check, or an exception thrown here, stops the
+                        ' import.
                         If Not Mastercam.Support.SearchManager.GetOpGroupDataInExternalFile(FilePath, myGRPdat, myOPSdat) Then
                             MessageBox.Show("NC打開失敗, 請修改NC文件", AppPaths.AssemblyName + " 提醒", MessageBoxButtons.OK, MessageBoxIcon.Error)
                             Return False
                         End If
                     Catch ex As Exception
+                        MessageBox.Show("NC打開失敗, 請修改NC文件", AppPaths.AssemblyName + " 提醒", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Return False
                     End Try
 
                     '將導入ID取段數，例如1-9取檔案中的1號及9號刀路，逐個導入，第2段起不導入刀路組（合併一起導入的結果），否則每次都要確認
@@ -109,6 +111,9 @@ Module OperationImporter
 
 
                 End If
+            Else
+                MessageBox.Show("導入參數設置錯誤, 源數據應為如: C:\XXX\1.mcam|1", AppPaths.AssemblyName + " 提醒", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return False
             End If
 
 
@@ -136,21 +141,19 @@ Module OperationImporter
                           New Mastercam.Operations.OperationsManager.ImportOptions With {.FilePath = FilePath,
                                                                                          .OperationID = idParts(0),
                                                                                          .CalcFeedsAndSpeed = calcFeeds,
-                                                                                         .DisableDuplicateToolCheck = Not disableDuplicates,
+                                                                                         .DisableDuplicateToolCheck = disableDuplicates,
                                                                                          .ImportOperationGeometry = importGeometry,
                                                                                          .ImportOperationGroups = importGroups,
                                                                                          .SetOpViewsToCurrentSystemViews = useSystemViews})
 
                 '後面段
                 For i As Integer = 1 To partCount - 1
-                    ' Only the first segment may import groups. In the segmented path
-                    ' DisableDuplicateToolCheck receives the inverse of the setting, unlike the
-                    ' single-ID import.
+                    ' Only the first segment may import groups.
                     Mastercam.Operations.OperationsManager.ImportOperation(
                               New Mastercam.Operations.OperationsManager.ImportOptions With {.FilePath = FilePath,
                                                                                              .OperationID = idParts(i),
                                                                                              .CalcFeedsAndSpeed = calcFeeds,
-                                                                                             .DisableDuplicateToolCheck = Not disableDuplicates,
+                                                                                             .DisableDuplicateToolCheck = disableDuplicates,
                                                                                              .ImportOperationGeometry = importGeometry,
                                                                                              .ImportOperationGroups = False,
                                                                                              .SetOpViewsToCurrentSystemViews = useSystemViews})

@@ -24,8 +24,7 @@ Public Class Form2
     Private NoNameOpWarning As String = "No groups or operations selected to import or the selected ops have no names."
     Private NodeNoSelectedWarning As String = "No nodes selected to import."
     ''' <summary>
-    ''' Stored under key 0 in the group-name map, so operations whose ParentID is 0 look up this
-    ''' text.
+    ''' Stored under key 0 in the group-name map, the key that stands for the top level.
     ''' </summary>
     Private Const TopNodeNameConst As String = "Operations and groups in libaray"
     ''' <summary>
@@ -35,9 +34,9 @@ Public Class Form2
         ' The result starts with the passed folder, then the working directory, then every scanned
         ' folder for which FolerHasMcFile is True. Contains compares strings exactly, so one
         ' folder spelled with other case or a trailing backslash is listed twice. Any exception
-        ' returns Nothing rather than a partial list.
+        ' returns the folders listed up to that point.
+        Dim LibFilePath As New List(Of String)
         Try
-            Dim LibFilePath As New List(Of String)
             If (Not String.IsNullOrEmpty(SelDirPath)) Then
                 LibFilePath.Add(SelDirPath)
             End If
@@ -63,7 +62,7 @@ Public Class Form2
             End If
             Return LibFilePath
         Catch ex As Exception
-            Return Nothing
+            Return LibFilePath
         End Try
     End Function
     Private Function FillComBox(Optional ByVal _SelDir As String = "") As Boolean
@@ -291,11 +290,15 @@ Public Class Form2
             ListBox1.Items.Clear()
             Dim str = ComboBox1.Text
             If (IO.Directory.Exists(str)) Then
-                Dim FilePath = FileScanner.FileExtent(str)
-                Dim LiBox As ListBox = Me.ListBox1
-                For i As Integer = 0 To FilePath.Count - 1
-                    LiBox.Items.Add(IO.Path.GetFileName(FilePath.Item(i)))
-                Next
+                ' A folder that cannot be read leaves the list empty.
+                Try
+                    Dim FilePath = FileScanner.FileExtent(str)
+                    Dim LiBox As ListBox = Me.ListBox1
+                    For i As Integer = 0 To FilePath.Count - 1
+                        LiBox.Items.Add(IO.Path.GetFileName(FilePath.Item(i)))
+                    Next
+                Catch ex As Exception
+                End Try
             End If
         End If
     End Sub
@@ -347,7 +350,8 @@ Public Class Form2
                             TreeView1.Nodes.Add(_root)
                             ' Up to version 19, every operation goes flat under the root. Later
                             ' versions rebuild the group hierarchy. A version name that is not
-                            ' numeric makes CDbl throw, and the outer Catch leaves only the root.
+                            ' numeric makes CDbl throw, and the outer Catch clears the tree and
+                            ' shows the error.
                             If CDbl(AppPaths.MastercamVersionName) <= 19 Then
                                 For i As Integer = 0 To _lBOpsDataArray.Length - 1
 
@@ -359,6 +363,9 @@ Public Class Form2
                                         _toolType = _ToolTypeDic.Item(CInt(_opData.OpTool.ToolTypeID))
                                         _ToolDiameter = _opData.OpTool.Diameter.ToString
                                         CornerMat = _opData.OpTool.CornerRadius
+                                    Else
+                                        _toolType = String.Empty
+                                        CornerMat = 0
                                     End If
 
                                     If String.IsNullOrEmpty(_OpName) Then
@@ -386,9 +393,11 @@ Public Class Form2
                                     _root.Nodes.Add(_node)
                                 Next
                             Else
-                                ' Maps group ID to group name. Key 0 stands for the top level.
+                                ' Maps group ID to group name, and _nodeDic to its node. Key 0
+                                ' stands for the top level.
                                 Dim _dic As New Dictionary(Of Integer, String)
                                 _dic.Add(0, TopNodeNameConst)
+                                Dim _nodeDic As New Dictionary(Of Integer, TreeNode)
                                 For i As Integer = 0 To _lBGroupDataArray.Length - 1
                                     Dim _newNode As New Windows.Forms.TreeNode
                                     ' Groups whose ParentID is 0 get no node and no map entry. A
@@ -407,15 +416,17 @@ Public Class Form2
                                             _pNode.Nodes.Add(_newNode)
                                         End If
                                         _dic.Add(_lBGroupDataArray(i).ID, _lBGroupDataArray(i).Name)
+                                        _nodeDic.Add(_lBGroupDataArray(i).ID, _newNode)
                                     End If
                                 Next
                                 For d As Integer = 0 To _lBOpsDataArray.Length - 1
                                     Dim _opData As Mastercam.Support.Types.ExternalOpsFileData = _lBOpsDataArray(d)
                                     Dim _parentID As Integer = _opData.ParentID
-                                    ' Operations are placed by their group's name, not by ID. An
-                                    ' operation whose ParentID is not in the map makes _dic throw,
-                                    ' and the outer Catch stops the build at that point.
-                                    Dim _pNode As TreeNode = TreeNodeHelpers.FindNodeByText(_root, _dic(_parentID))
+                                    ' Operations are placed under their group's node by ID, and
+                                    ' those at the top level under the root. An operation whose
+                                    ' ParentID has no group node makes _nodeDic throw, and the
+                                    ' outer Catch clears the tree and shows the error.
+                                    Dim _pNode As TreeNode = If(_parentID = 0, _root, _nodeDic(_parentID))
                                     Dim _opId As Integer = _opData.OpIdn
                                     _opCodeName = _OpCodeDic.Item(_opData.OpCode)
                                     _OpName = _opData.Name
@@ -423,6 +434,9 @@ Public Class Form2
                                         _toolType = _ToolTypeDic.Item(CInt(_opData.OpTool.ToolTypeID))
                                         _ToolDiameter = CStr(_opData.OpTool.Diameter)
                                         CornerMat = _opData.OpTool.CornerRadius
+                                    Else
+                                        _toolType = String.Empty
+                                        CornerMat = 0
                                     End If
 
                                     If String.IsNullOrEmpty(_OpName) Then
@@ -460,15 +474,18 @@ Public Class Form2
                 End If
             End If
         Catch ex As Exception
+            TreeView1.Nodes.Clear()
+            MessageBox.Show(NullErrorMessage, AppPaths.AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     Private Sub TreeView1_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TreeView1.MouseDown
         ' A click outside any node gives Nothing from GetNodeAt. The exception that follows is
         ' swallowed, so nothing happens.
         Try
-            ' A left click toggles only this node. A right click also selects the node and gives
-            ' its children the same state. A middle click imports the current checks at once.
-            If (e.Button = Windows.Forms.MouseButtons.Left) Then
+            ' A left click toggles only this node; on the check box the tree toggles it itself. A
+            ' right click also selects the node and gives its children the same state. A middle
+            ' click imports the current checks at once.
+            If (e.Button = Windows.Forms.MouseButtons.Left) AndAlso Me.TreeView1.HitTest(e.X, e.Y).Location <> TreeViewHitTestLocations.StateImage Then
                 Dim _currentNode As System.Windows.Forms.TreeNode = Me.TreeView1.GetNodeAt(e.X, e.Y)
                 If (_currentNode.Checked) Then
                     _currentNode.Checked = False
