@@ -32,7 +32,7 @@ Public Class Form2
     ''' </summary>
     Private Function FillSelectDicList(Optional ByVal SelDirPath As String = "") As List(Of String)
         ' The result starts with the passed folder, then the working directory, then every scanned
-        ' folder for which FolerHasMcFile is True. Contains compares strings exactly, so one
+        ' folder for which FolderHasMcFile is True. Contains compares strings exactly, so one
         ' folder spelled with other case or a trailing backslash is listed twice. Any exception
         ' returns the folders listed up to that point.
         Dim LibFilePath As New List(Of String)
@@ -44,14 +44,14 @@ Public Class Form2
             If (Not LibFilePath.Contains(DefaultLibDir)) Then
                 LibFilePath.Add(DefaultLibDir)
             End If
-            Dim DicTaskBarPath As New FileScanner.GetTaskbarPath
-            ' Scanned folders are added only when RunGL returns True; otherwise the list holds
+            Dim FolderScan As New FileScanner.LibraryFolderScan
+            ' Scanned folders are added only when FindFolders returns True; otherwise the list holds
             ' just the first one or two entries.
-            If (DicTaskBarPath.RunGL()) Then
+            If (FolderScan.FindFolders()) Then
                 Dim DicList As List(Of String) = FileScanner.DicList
                 If (DicList.Count >= 1) Then
                     For i As Integer = 0 To DicList.Count - 1
-                        Dim HasDicPath = FileScanner.FolerHasMcFile(DicList(i))
+                        Dim HasDicPath = FileScanner.FolderHasMcFile(DicList(i))
                         If (HasDicPath) Then
                             If (Not LibFilePath.Contains(DicList(i))) Then
                                 LibFilePath.Add(DicList(i))
@@ -292,7 +292,7 @@ Public Class Form2
             If (IO.Directory.Exists(str)) Then
                 ' A folder that cannot be read leaves the list empty.
                 Try
-                    Dim FilePath = FileScanner.FileExtent(str)
+                    Dim FilePath = FileScanner.GetMcFiles(str)
                     Dim LiBox As ListBox = Me.ListBox1
                     For i As Integer = 0 To FilePath.Count - 1
                         LiBox.Items.Add(IO.Path.GetFileName(FilePath.Item(i)))
