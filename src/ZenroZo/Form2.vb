@@ -330,20 +330,20 @@ Public Class Form2
                         Dim _lBGroupDataArray() As Mastercam.Support.Types.ExternalGroupsFileData = _lBGroups
                         Dim _lBOpsDataArray() As Mastercam.Support.Types.ExternalOpsFileData = OpDataArray
                         If (_OK) AndAlso (_lBOpsDataArray.Length > 0) Then
-                            Dim _her As New LookupModule.ResourceLookups
+                            Dim _lookups As New LookupModule.ResourceLookups
                             Dim _str As String = "OpCode"
                             ' A Hashtable returns Nothing for a missing key, and & treats Nothing
                             ' as an empty string. An unknown code therefore gives an empty name
                             ' instead of an exception.
-                            Dim _OpCodeDic As Hashtable = _her.LoadResourceTable(_str)        '将字符串值转换为对应的ID
+                            Dim _OpCodeDic As Hashtable = _lookups.LoadResourceTable(_str)        '将字符串值转换为对应的ID
                             _str = "ToolType"
-                            Dim _ToolTypeDic As Hashtable = _her.LoadResourceTable(_str)
+                            Dim _ToolTypeDic As Hashtable = _lookups.LoadResourceTable(_str)
                             Dim _opCodeName As String = String.Empty
                             Dim _OpName As String = String.Empty
                             Dim _toolType As String = String.Empty
                             Dim _ToolDiameter As String = String.Empty
                             Dim _nodeText As String = String.Empty
-                            Dim CornerMat As Double
+                            Dim _cornerRadius As Double
                             Dim _root As New System.Windows.Forms.TreeNode()
                             _root.Name = _selFile
                             _root.Text = IO.Path.GetFileNameWithoutExtension(ListBox1.SelectedItem.ToString)
@@ -362,10 +362,10 @@ Public Class Form2
                                     If (_opData.OpTool.ToolTypeID <> Mastercam.Database.Types.ToolType.Undefined) Then
                                         _toolType = _ToolTypeDic.Item(CInt(_opData.OpTool.ToolTypeID))
                                         _ToolDiameter = _opData.OpTool.Diameter.ToString
-                                        CornerMat = _opData.OpTool.CornerRadius
+                                        _cornerRadius = _opData.OpTool.CornerRadius
                                     Else
                                         _toolType = String.Empty
-                                        CornerMat = 0
+                                        _cornerRadius = 0
                                     End If
 
                                     If String.IsNullOrEmpty(_OpName) Then
@@ -382,8 +382,8 @@ Public Class Form2
                                         _nodeText = _nodeText & " " & _toolType & " " & DiameterSymbol & _ToolDiameter
 
                                     End If
-                                    If (CornerMat > 0.01) Then
-                                        _nodeText = _nodeText & "." & CStr(CornerMat)
+                                    If (_cornerRadius > 0.01) Then
+                                        _nodeText = _nodeText & "." & CStr(_cornerRadius)
                                     End If
                                     Dim _node As New System.Windows.Forms.TreeNode
                                     _node.Text = _nodeText
@@ -433,10 +433,10 @@ Public Class Form2
                                     If (_opData.OpTool.ToolTypeID <> Mastercam.Database.Types.ToolType.Undefined) Then
                                         _toolType = _ToolTypeDic.Item(CInt(_opData.OpTool.ToolTypeID))
                                         _ToolDiameter = CStr(_opData.OpTool.Diameter)
-                                        CornerMat = _opData.OpTool.CornerRadius
+                                        _cornerRadius = _opData.OpTool.CornerRadius
                                     Else
                                         _toolType = String.Empty
-                                        CornerMat = 0
+                                        _cornerRadius = 0
                                     End If
 
                                     If String.IsNullOrEmpty(_OpName) Then
@@ -448,8 +448,8 @@ Public Class Form2
                                         _nodeText = _nodeText & " " & _toolType & " " & DiameterSymbol & _ToolDiameter
 
                                     End If
-                                    If (CornerMat > 0.01) Then
-                                        _nodeText = _nodeText & "." & CStr(CornerMat)
+                                    If (_cornerRadius > 0.01) Then
+                                        _nodeText = _nodeText & "." & CStr(_cornerRadius)
                                     End If
                                     Dim _node As New System.Windows.Forms.TreeNode
                                     _node.Text = _nodeText
@@ -575,7 +575,7 @@ Public Class Form2
         Return str
     End Function
 
-    Private Sub OnlineHelpToolStripMenuItem1_Click(sender As System.Object, e As System.EventArgs) Handles AboutToolStripMenuItem.Click
+    Private Sub AboutToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles AboutToolStripMenuItem.Click
         Dim _about As New About
         _about.ShowDialog()
     End Sub
