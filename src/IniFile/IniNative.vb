@@ -36,23 +36,23 @@ Module IniNative
     ''' </summary>
     Public Function IsTrueValue(ByVal txt As String) As Boolean
 
-        Dim aftCatch As Boolean = False
+        Dim result As Boolean = False
         Try
 
             If IsNumeric(txt) Then
                 If CInt(txt) = CInt(1) Then
-                    aftCatch = True
+                    result = True
                 End If
 
             ElseIf String.Compare(txt.ToUpper, "TRUE") = 0 Then
-                aftCatch = True
+                result = True
             End If
 
         Catch ex As Exception
-            aftCatch = False
+            result = False
         End Try
 
-        Return aftCatch
+        Return result
 
     End Function
 

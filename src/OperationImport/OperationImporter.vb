@@ -23,7 +23,7 @@ Module OperationImporter
     Public Function LoadImportFlags() As ImportFlags
         ' Every key is read from the ImportOptions section of Defaults.IniFilePath. A missing key
         ' reads as "", which IsTrueValue treats as False.
-        Dim aftCatch As ImportFlags
+        Dim result As ImportFlags
         Dim ConfigVar As New ImportFlags
         Try
             Dim CalcCuttingNeedImportGeo As Boolean = IsTrueValue(ReadIniValue("ImportOptions", "CalcCuttingNeedImportGeo", "", Defaults.IniFilePath))
@@ -41,19 +41,19 @@ Module OperationImporter
             ' Key names differ from field names: UseImportedViews feeds SetViewsToSystemViews, and
             ' CalcCuttingNeedImportGeo feeds CalcFeedsAndSpeed.
             ConfigVar.SetViewsToSystemViews = UseImportedViews
-            aftCatch = ConfigVar
+            result = ConfigVar
         Catch ex As Exception
-            aftCatch = ConfigVar
+            result = ConfigVar
         End Try
 
-        Return aftCatch
+        Return result
 
     End Function
 
     '導入刀路
-    Public Function ImportOperations(pegCatch As String, pegConfig As ImportFlags) As Boolean
+    Public Function ImportOperations(fileAndIds As String, flags As ImportFlags) As Boolean
 
-        ' pegCatch is "path|id" or "path|id-id-...". False is returned after a message for empty
+        ' fileAndIds is "path|id" or "path|id-id-...". False is returned after a message for empty
         ' input, a wrong separator count, a missing file, or an unreadable file.
         Dim FilePath As String = String.Empty
         Dim ID As String = String.Empty
@@ -62,15 +62,15 @@ Module OperationImporter
 
         Try
 
-            If String.IsNullOrEmpty(pegCatch) Then
+            If String.IsNullOrEmpty(fileAndIds) Then
                 MessageBox.Show("未輸入檔案名稱及ID編號", AppPaths.AssemblyName + " 提醒", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             End If
 
             '檔案名稱
-            If InStr(pegCatch, "|") > 0 Then
+            If InStr(fileAndIds, "|") > 0 Then
 
-                Dim parts As String() = Split(pegCatch, "|")   '僅為路徑與名稱，則檢查檔案是否存在
+                Dim parts As String() = Split(fileAndIds, "|")   '僅為路徑與名稱，則檢查檔案是否存在
 
                 ' Exactly one "|" is accepted. "C:\a\1.mcam|1" gives path "C:\a\1.mcam" and ID
                 ' "1".
@@ -117,11 +117,11 @@ Module OperationImporter
             End If
 
 
-            Dim useSystemViews As Boolean = pegConfig.SetViewsToSystemViews
-            Dim importGeometry As Boolean = pegConfig.ImportGeometry
-            Dim disableDuplicates As Boolean = pegConfig.DisableDuplicateTools
-            Dim importGroups As Boolean = pegConfig.ImportGroups
-            Dim calcFeeds As Boolean = pegConfig.CalcFeedsAndSpeed
+            Dim useSystemViews As Boolean = flags.SetViewsToSystemViews
+            Dim importGeometry As Boolean = flags.ImportGeometry
+            Dim disableDuplicates As Boolean = flags.DisableDuplicateTools
+            Dim importGroups As Boolean = flags.ImportGroups
+            Dim calcFeeds As Boolean = flags.CalcFeedsAndSpeed
 
             '若無 - 號
             If partCount = 0 Then Mastercam.Operations.OperationsManager.ImportOperation(

@@ -35,31 +35,31 @@ Public Class TpWindowLoc
     Private Delegate Function ChildWindowProc(ByVal Handle As IntPtr, ByVal Parameter As IntPtr) As Boolean
 
     '主窗口下级窗口枚举，现为获取窗体右上角位置，用于初始窗体不会跳动及显示于右上角（静态函数）
-    Private Shared Function TpGetProgramWindowInfo(Optional ByVal CriticalStatus As String = "刀路") As Point
+    Private Shared Function TpGetProgramWindowInfo(Optional ByVal WindowTitle As String = "刀路") As Point
 
         ' Stays (0,0) when no matching window is found or an error occurs.
-        Dim aftCatch As Point = Nothing
+        Dim Location As Point = Nothing
         Dim Wins As RECT = Nothing
 
         Try
 
-            Dim phCatch As hWndCatch = MainWindowCrawl(Process.GetCurrentProcess.MainWindowHandle, CriticalStatus, True)
+            Dim Found As hWndCatch = MainWindowCrawl(Process.GetCurrentProcess.MainWindowHandle, WindowTitle, True)
 
-            If phCatch.BolValid Then GetWindowRect(phCatch.Handle, Wins)
+            If Found.BolValid Then GetWindowRect(Found.Handle, Wins)
 
             ' The point is the panel's top-right corner in screen coordinates. A right edge of
             ' 1600 exceeds 1000, so X becomes 20.
-            aftCatch.X = Wins.Right
-            aftCatch.Y = Wins.Top
+            Location.X = Wins.Right
+            Location.Y = Wins.Top
 
             '如遇错误，则赋予一个定值
-            If aftCatch.X > 1000 Then aftCatch.X = 20
+            If Location.X > 1000 Then Location.X = 20
 
         Catch ex As Exception
 
         End Try
 
-        Return aftCatch
+        Return Location
 
     End Function
 
@@ -68,28 +68,28 @@ Public Class TpWindowLoc
     Private Shared Function EnumChildWindows(ByVal Handle As IntPtr, ByVal Callback As ChildWindowProc, ByVal Parameter As IntPtr) As Boolean
     End Function
 
-    Private Shared Function EnumerateChildWindows(ByVal WindwosHandle As IntPtr) As IntPtr()
+    Private Shared Function EnumerateChildWindows(ByVal WindowHandle As IntPtr) As IntPtr()
         Dim ChildrenList As New List(Of IntPtr)
         ' The GCHandle carries the managed list through the native parameter. It can be freed in
         ' Finally because EnumChildWindows invokes every callback before it returns.
         Dim ListHandle As GCHandle = GCHandle.Alloc(ChildrenList)
         Try
-            EnumChildWindows(WindwosHandle, New ChildWindowProc(AddressOf TpEnumWindow), GCHandle.ToIntPtr(ListHandle))
+            EnumChildWindows(WindowHandle, New ChildWindowProc(AddressOf TpEnumWindow), GCHandle.ToIntPtr(ListHandle))
         Finally
             If ListHandle.IsAllocated Then ListHandle.Free()
         End Try
         Return ChildrenList.ToArray()
     End Function
 
-    Private Shared Function TpEnumWindow(ByVal Hwnd As IntPtr, ByVal Ip As IntPtr) As Boolean
-        Dim GcHandle1 As GCHandle = GCHandle.FromIntPtr(Ip)
+    Private Shared Function TpEnumWindow(ByVal Hwnd As IntPtr, ByVal Parameter As IntPtr) As Boolean
+        Dim ListHandle As GCHandle = GCHandle.FromIntPtr(Parameter)
         ' Collecting every handle and always returning True means all descendant windows are
         ' gathered, not just the direct children.
-        Dim Lcw As List(Of IntPtr) = DirectCast(GcHandle1.Target, List(Of IntPtr))
-        If Lcw Is Nothing Then
+        Dim ChildrenList As List(Of IntPtr) = DirectCast(ListHandle.Target, List(Of IntPtr))
+        If ChildrenList Is Nothing Then
             Throw New Exception("Invalid list pointer.")
         End If
-        Lcw.Add([Hwnd])
+        ChildrenList.Add(Hwnd)
         Return True
     End Function
 
@@ -98,9 +98,9 @@ Public Class TpWindowLoc
     Public Shared Function GetWindowRect(ByVal hWnd As IntPtr, ByRef lpRect As RECT) As Boolean
     End Function
 
-    Private Shared Function MainWindowCrawl(ByVal mainWindowHandle As IntPtr, ByVal TitleStatus As String, Optional ByVal strBoolMatchDefault As Boolean = False) As hWndCatch
+    Private Shared Function MainWindowCrawl(ByVal mainWindowHandle As IntPtr, ByVal WindowTitle As String, Optional ByVal MatchDefaultTitle As Boolean = False) As hWndCatch
 
-        Dim phCatch As hWndCatch = Nothing
+        Dim Found As hWndCatch = Nothing
         Try
 
             ' A zero main handle returns an empty result with BolValid False.
@@ -117,15 +117,15 @@ Public Class TpWindowLoc
                         ' Comparison is exact and case-sensitive. Windows are checked in
                         ' enumeration order, so an earlier fallback-titled window wins over a
                         ' later exact match.
-                        If Title = TitleStatus Then
-                            phCatch.BolValid = True
-                            phCatch.Handle = Win
-                            phCatch.Title = Title
+                        If Title = WindowTitle Then
+                            Found.BolValid = True
+                            Found.Handle = Win
+                            Found.Title = Title
                             Exit For
-                        ElseIf strBoolMatchDefault AndAlso Title = "Mastercam 2020" Then
-                            phCatch.BolValid = True
-                            phCatch.Handle = Win
-                            phCatch.Title = Title
+                        ElseIf MatchDefaultTitle AndAlso Title = "Mastercam 2020" Then
+                            Found.BolValid = True
+                            Found.Handle = Win
+                            Found.Title = Title
                             Exit For
                         End If
 
@@ -139,7 +139,7 @@ Public Class TpWindowLoc
 
         End Try
 
-        Return phCatch
+        Return Found
 
     End Function
 
