@@ -40,7 +40,7 @@ Module IniNative
         Try
 
             If IsNumeric(txt) Then
-                If CInt(txt) = CInt(1) Then
+                If CInt(txt) = 1 Then
                     result = True
                 End If
 

@@ -81,8 +81,7 @@ Module TreeNodeHelpers
         ' The tree must have at least one top-level node.
         Dim topNode As TreeNode = tree.Nodes.Item(0)
         Do Until topNode Is Nothing
-            Dim child As TreeNode = Nothing
-            child = topNode.FirstNode
+            Dim child As TreeNode = topNode.FirstNode
             Do Until child Is Nothing
                 If child.Checked Then
                     ' Every ticked second-level node needs a non-null Tag.

@@ -15,10 +15,9 @@ Namespace ZenroZo
 ''' </summary>
 Public Class Form2
     ''' <summary>
-    ''' Val("221") gives 221, and ChrW turns it into one character, which is placed before the tool
-    ''' diameter in node text.
+    ''' Character 221, which is placed before the tool diameter in node text.
     ''' </summary>
-    Private DiameterSymbol As String = ChrW(CInt(Val("221")))
+    Private DiameterSymbol As String = ChrW(221)
     Private NoNameTool As String = "No tools or operations found in this file."
     Private NullErrorMessage As String = "Unexpected error."
     Private NoNameOpWarning As String = "No groups or operations selected to import or the selected ops have no names."
@@ -51,8 +50,7 @@ Public Class Form2
                 Dim DicList As List(Of String) = FileScanner.DicList
                 If (DicList.Count >= 1) Then
                     For i As Integer = 0 To DicList.Count - 1
-                        Dim HasDicPath = FileScanner.FolderHasMcFile(DicList(i))
-                        If (HasDicPath) Then
+                        If (FileScanner.FolderHasMcFile(DicList(i))) Then
                             If (Not LibFilePath.Contains(DicList(i))) Then
                                 LibFilePath.Add(DicList(i))
                             End If
@@ -197,7 +195,7 @@ Public Class Form2
         If Not (IO.Directory.Exists(tmpCustDir)) Then
             IO.Directory.CreateDirectory(tmpCustDir)
         End If
-        System.Diagnostics.Process.Start("explorer", tmpCustDir & "")
+        System.Diagnostics.Process.Start("explorer", tmpCustDir)
     End Sub
     Private Sub SaveFileSToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles SaveFileSToolStripMenuItem.Click
         ' Saves the current file into the working directory under its own base name.
@@ -293,9 +291,8 @@ Public Class Form2
                 ' A folder that cannot be read leaves the list empty.
                 Try
                     Dim FilePath = FileScanner.GetMcFiles(str)
-                    Dim LiBox As ListBox = Me.ListBox1
                     For i As Integer = 0 To FilePath.Count - 1
-                        LiBox.Items.Add(IO.Path.GetFileName(FilePath.Item(i)))
+                        ListBox1.Items.Add(IO.Path.GetFileName(FilePath.Item(i)))
                     Next
                 Catch ex As Exception
                 End Try
@@ -324,20 +321,16 @@ Public Class Form2
                     Catch ex As Exception
                     End Try
                     If (_hasTool) = True Then
-                        Dim _lBGroups() As Mastercam.Support.Types.ExternalGroupsFileData = New Mastercam.Support.Types.ExternalGroupsFileData() {}
-                        Dim OpDataArray() As Mastercam.Support.Types.ExternalOpsFileData = New Mastercam.Support.Types.ExternalOpsFileData() {}
-                        Dim _OK = SearchManager.GetOpGroupDataInExternalFile(_selFile, _lBGroups, OpDataArray)
-                        Dim _lBGroupDataArray() As Mastercam.Support.Types.ExternalGroupsFileData = _lBGroups
-                        Dim _lBOpsDataArray() As Mastercam.Support.Types.ExternalOpsFileData = OpDataArray
+                        Dim _lBGroupDataArray() As Mastercam.Support.Types.ExternalGroupsFileData = New Mastercam.Support.Types.ExternalGroupsFileData() {}
+                        Dim _lBOpsDataArray() As Mastercam.Support.Types.ExternalOpsFileData = New Mastercam.Support.Types.ExternalOpsFileData() {}
+                        Dim _OK = SearchManager.GetOpGroupDataInExternalFile(_selFile, _lBGroupDataArray, _lBOpsDataArray)
                         If (_OK) AndAlso (_lBOpsDataArray.Length > 0) Then
                             Dim _lookups As New LookupModule.ResourceLookups
-                            Dim _str As String = "OpCode"
                             ' A Hashtable returns Nothing for a missing key, and & treats Nothing
                             ' as an empty string. An unknown code therefore gives an empty name
                             ' instead of an exception.
-                            Dim _OpCodeDic As Hashtable = _lookups.LoadResourceTable(_str)        '将字符串值转换为对应的ID
-                            _str = "ToolType"
-                            Dim _ToolTypeDic As Hashtable = _lookups.LoadResourceTable(_str)
+                            Dim _OpCodeDic As Hashtable = _lookups.LoadResourceTable("OpCode")        '将字符串值转换为对应的ID
+                            Dim _ToolTypeDic As Hashtable = _lookups.LoadResourceTable("ToolType")
                             Dim _opCodeName As String = String.Empty
                             Dim _OpName As String = String.Empty
                             Dim _toolType As String = String.Empty
