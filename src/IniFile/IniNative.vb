@@ -89,17 +89,17 @@ Module IniNative
 
     End Function
 
-    Public Function StripPatternA(ByVal input As String) As String
+    Public Function DigitsOnly(ByVal input As String) As String
         ' Keeps digits only: "A-12 b3" gives "123".
         Return System.Text.RegularExpressions.Regex.Replace(input, "\D+", "")
     End Function
 
-    Public Function StripPatternB(ByVal input As String) As String
+    Public Function DigitsAndHyphensOnly(ByVal input As String) As String
         ' Keeps digits and hyphens: "A-12 b3" gives "-123".
         Return System.Text.RegularExpressions.Regex.Replace(input, "[^0-9\-]", "")
     End Function
 
-    Public Function StripPatternC(ByVal input As String) As String
+    Public Function RemoveWhitespace(ByVal input As String) As String
         Return System.Text.RegularExpressions.Regex.Replace(input, "[\s\ ]", "")
     End Function
 
